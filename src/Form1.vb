@@ -30,7 +30,8 @@ Public Class Form1
                 ' Disabled so a second click cannot call RunWorkerAsync while the scan is busy.
                 Button1.Enabled = False
             Case 1
-                For Each delItem As ListViewItem In SongMatches.Items
+                ' A copy of the items, so that removing one does not skip the next.
+                For Each delItem As ListViewItem In New ArrayList(SongMatches.Items)
                     If delItem.Checked = True Then
                         Try
                             File.Delete(delItem.Text)
