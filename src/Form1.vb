@@ -51,8 +51,9 @@ Public Class Form1
         For Each file As FileInfo In dirInfo
             Dim tmpHash As String = getMD5Hash(file.FullName)
             ' The first file seen with a given hash is kept; only later copies go into
-            ' arrSameSongs, so the original is never listed for deletion.
-            If arrHashHolder.Contains(tmpHash) Then
+            ' arrSameSongs, so the original is never listed for deletion. A file that could not be
+            ' read has the empty hash and is never a match.
+            If tmpHash <> "" AndAlso arrHashHolder.Contains(tmpHash) Then
                 'matches
                 arrSameSongs.Add(file.FullName)
             Else
@@ -117,6 +118,15 @@ Public Class Form1
     End Sub
 
     Private Sub BackgroundWorker1_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
+        If Not IsNothing(e.Error) Then
+            ' A scan that failed lists nothing and forgets what it saw, so Begin can start it again.
+            MsgBox("Error:" & vbNewLine & e.Error.Message, MsgBoxStyle.Critical)
+            arrHashHolder.Clear()
+            arrSameSongs.Clear()
+            songCount = 0
+            Button1.Enabled = True
+            Exit Sub
+        End If
         CompletedWork()
     End Sub
 
@@ -146,8 +156,9 @@ Public Class Form1
             'online check sucessful
             Dim remVerInfoSplit() As String = remVerInfo.Split("|")
             ' The remote text is expected as "version|link". Any version unlike myVersion, older
-            ' or newer, shows the dialog; for example "1.0.1|link" puts "link" into Form2.
-            If Not remVerInfoSplit(0) = myVersion Then
+            ' or newer, shows the dialog; for example "1.0.1|link" puts "link" into Form2. A text
+            ' without "|" holds no link and shows nothing.
+            If Not remVerInfoSplit(0) = myVersion AndAlso remVerInfoSplit.Length > 1 Then
                 Form2.LinkLabel1.Text = remVerInfoSplit(1)
                 Form2.ShowDialog()
             End If

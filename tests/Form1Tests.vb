@@ -109,6 +109,7 @@ Public Class Form1Tests
     <Theory>
     <InlineData("1.0.1|http://updates.example/new", True)>
     <InlineData("1.0.0|http://updates.example/same", False)>
+    <InlineData("1.0.1", False)>
     Public Sub UpdateCheckShowsLinkOnlyForAnotherVersion(ByVal offer As String, ByVal shown As Boolean)
         File.WriteAllText(server.UpdateFile, offer)
         StartForm1()
@@ -132,12 +133,29 @@ Public Class Form1Tests
         WriteSong(Path.Combine("sub", "copy.mp3"), "song")
         WriteSong("other.mp3", "other")
         WriteSong("song.txt", "song")
+        ' Two distinct songs that cannot be read during the scan are no copies of each other.
+        WriteSong("locked1.mp3", "locked1")
+        WriteSong("locked2.mp3", "locked2")
         StartForm1()
-        Scan()
-        Assert.Equal("Processed 3 songs. 1 matches.", form.lblStatus.Text)
+        Using locked1 As New FileStream(Path.Combine(songs, "locked1.mp3"), FileMode.Open, FileAccess.Read, FileShare.None),
+              locked2 As New FileStream(Path.Combine(songs, "locked2.mp3"), FileMode.Open, FileAccess.Read, FileShare.None)
+            Scan()
+        End Using
+        Assert.Equal("Processed 5 songs. 1 matches.", form.lblStatus.Text)
         Dim row As ListViewItem = Assert.Single(form.SongMatches.Items.Cast(Of ListViewItem))
         Assert.Equal(Path.Combine(songs, "sub", "copy.mp3"), row.Text)
         Assert.True(row.Checked)
+    End Sub
+
+    <Fact>
+    Public Sub ScanThatFailsShowsErrorAndKeepsBegin()
+        StartForm1()
+        form.TextBox1.Text = songs
+        form.Button1.PerformClick()
+        WaitFor(Function() form.Button1.Enabled)
+        Assert.StartsWith("Error:" & vbNewLine, MessageText(Assert.Single(dialogs)))
+        Assert.Equal("Begin", form.Button1.Text)
+        Assert.Empty(form.SongMatches.Items)
     End Sub
 
     <Fact>
