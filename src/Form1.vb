@@ -26,7 +26,7 @@ Public Class Form1
                     Exit Sub
                 End If
                 lblStatus.Text = "Listing all music..."
-                BackgroundWorker1.RunWorkerAsync()
+                BackgroundWorker1.RunWorkerAsync(TextBox1.Text)
                 ' Disabled so a second click cannot call RunWorkerAsync while the scan is busy.
                 Button1.Enabled = False
             Case 1
@@ -77,8 +77,9 @@ Public Class Form1
             Dim I As Integer
             Dim strHash As String
             ByteSource = System.IO.File.ReadAllBytes(inputFile)
-            Dim MD5 As New Security.Cryptography.MD5CryptoServiceProvider
-            ByteHash = MD5.ComputeHash(ByteSource)
+            Using MD5 As New Security.Cryptography.MD5CryptoServiceProvider
+                ByteHash = MD5.ComputeHash(ByteSource)
+            End Using
             strHash = ""
             For I = 0 To ByteHash.Length - 1
                 ' "x2" gives two lowercase hex digits per byte, so 16 MD5 bytes become 32
@@ -101,7 +102,7 @@ Public Class Form1
     End Sub
 
     Private Sub BackgroundWorker1_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
-        Dim FileDirectoryPath As DirectoryInfo = New DirectoryInfo(TextBox1.Text)
+        Dim FileDirectoryPath As DirectoryInfo = New DirectoryInfo(e.Argument)
         SearchFile(FileDirectoryPath, "*.mp3")
     End Sub
 
