@@ -149,6 +149,7 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub ScanThatFailsShowsErrorAndKeepsBegin()
+        ' The chosen folder is gone by the time Begin is pressed.
         StartForm1()
         form.TextBox1.Text = songs
         form.Button1.PerformClick()
