@@ -47,8 +47,8 @@ Public Class Form1
     End Sub
 
     Private Sub SearchFile(ByVal SearchDir As DirectoryInfo, ByVal searchFileName As String)
-        Dim dirInfo As FileInfo() = SearchDir.GetFiles(searchFileName)
-        For Each file As FileInfo In dirInfo
+        Dim files As FileInfo() = SearchDir.GetFiles(searchFileName)
+        For Each file As FileInfo In files
             Dim tmpHash As String = getMD5Hash(file.FullName)
             ' The first file seen with a given hash is kept; only later copies go into
             ' arrSameSongs, so the original is never listed for deletion. A file that could not be
