@@ -102,8 +102,7 @@ Public Class Form1
     End Sub
 
     Private Sub BackgroundWorker1_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
-        Dim FileDirectoryPath As DirectoryInfo = New DirectoryInfo(e.Argument)
-        SearchFile(FileDirectoryPath, "*.mp3")
+        SearchFile(New DirectoryInfo(e.Argument), "*.mp3")
     End Sub
 
     Private Sub CompletedWork()
